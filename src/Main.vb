@@ -68,9 +68,11 @@ Public Class Main
         ' was filled in from defaults or the registry, and the executable exists. config_needed
         ' makes the first run show the form so a detected path can be checked.
         If tb_ME2Path.Text.Length > 0 And tb_EXEName.Text.Length > 0 And cmdarg <> "/config" And config_needed = False And My.Computer.FileSystem.FileExists(tb_ME2Path.Text & "\Binaries\" & tb_EXEName.Text) Then
-            Me.WindowState = FormWindowState.Minimized
             Me.ShowInTaskbar = False
-            RunGame()
+            Me.WindowState = FormWindowState.Minimized
+            ' Under Mono, ShowInTaskbar recreates the window here, which runs Main_Load once more
+            ' and starts the game there.
+            If ME2Process Is Nothing Then RunGame()
         ElseIf My.Computer.FileSystem.FileExists(tb_ME2Path.Text & "\Binaries\" & tb_EXEName.Text) Then
             btn_Run.Enabled = True
         Else

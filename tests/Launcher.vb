@@ -3,7 +3,7 @@
 
 ''' <summary>
 ''' Starts the built launcher as a user would, under the DISPLAY that xvfb-run gives, with its own HOME,
-''' registry and game folder, and drives it with xdotool.
+''' registry and copy of the stand-in game, with stubs/ on PATH, and drives it with xdotool.
 ''' </summary>
 Public Class Launcher
     Implements IDisposable
@@ -11,10 +11,14 @@ Public Class Launcher
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "massaffinity-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Game As String = Root & "/home/Mass Effect 2"
     Public Program As Process
+    Public ReadOnly Output As New Text.StringBuilder
+    ' xunit runs a shadow copy of this assembly; CodeBase names the build folder beside the program.
+    Private Shared ReadOnly Folder As String = Path.GetDirectoryName(New Uri(GetType(Launcher).Assembly.CodeBase).LocalPath)
+    Private Shared ReadOnly Stubs As String = Path.GetFullPath(Folder & "/../../../../stubs")
 
     Public Sub New()
         Directory.CreateDirectory(Game & "/Binaries")
-        File.WriteAllText(Game & "/Binaries/MassEffect2.exe", "")
+        File.Copy(Stubs & "/Mass Effect 2/Binaries/MassEffect2.exe", Game & "/Binaries/MassEffect2.exe")
     End Sub
 
     ''' <summary>Sets HKEY_LOCAL_MACHINE\SOFTWARE\BioWare\Mass Effect 2, value Path, in Mono's registry.</summary>
@@ -24,44 +28,49 @@ Public Class Launcher
         File.WriteAllText(key & "/values.xml", "<values><value name=""Path"" type=""string"">" & value & "</value></values>")
     End Sub
 
-    Public Sub Start(Optional arguments As String = "")
-        ' xunit runs a shadow copy of this assembly; CodeBase names the build folder beside the program.
-        Dim folder = Path.GetDirectoryName(New Uri(GetType(Launcher).Assembly.CodeBase).LocalPath)
-        Dim info As New ProcessStartInfo("mono", """" & folder & "/MassAffinity.exe"" " & arguments)
+    ''' <summary>Starts the launcher; the stand-in game that it starts runs for gameSeconds.</summary>
+    Public Sub Start(Optional arguments As String = "", Optional gameSeconds As Integer = 20)
+        Dim info As New ProcessStartInfo("mono", """" & Folder & "/MassAffinity.exe"" " & arguments)
         info.UseShellExecute = False
+        info.RedirectStandardOutput = True
         info.EnvironmentVariables("HOME") = Root & "/home"
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         info.EnvironmentVariables("MONO_REGISTRY_PATH") = Root & "/registry"
+        info.EnvironmentVariables("PATH") = Stubs & ":" & Environment.GetEnvironmentVariable("PATH")
+        info.EnvironmentVariables("ME2_STUB_SECONDS") = gameSeconds.ToString()
         Program = Process.Start(info)
+        AddHandler Program.OutputDataReceived, Sub(sender, e) Output.AppendLine(e.Data)
+        Program.BeginOutputReadLine()
     End Sub
 
-    ''' <summary>Waits up to ten seconds for a visible window with this exact title.</summary>
-    Public Function Window(name As String) As String
-        For i = 1 To 50
-            Dim id = Xdotool("search --onlyvisible --name ""^" & Regex.Escape(name) & "$""")
-            If id <> "" Then Return id.Split(ChrW(10))(0)
-            Threading.Thread.Sleep(200)
-        Next
-        Throw New Exception("no window " & name)
+    Public Function HasWindow(name As String) As Boolean
+        Return Window(name, 1) IsNot Nothing
     End Function
 
-    Public Function HasWindow(name As String) As Boolean
-        Return Xdotool("search --onlyvisible --name ""^" & Regex.Escape(name) & "$""") <> ""
+    ''' <summary>Waits for a visible window with this exact title, tries times 200 ms apart.</summary>
+    Public Function Window(name As String, Optional tries As Integer = 50) As String
+        For i = 1 To tries
+            Dim ids = Run("xdotool", "search --onlyvisible --name ""^" & Regex.Escape(name) & "$""")
+            If ids <> "" Then Return ids.Split(ChrW(10))(0)
+            Threading.Thread.Sleep(200)
+        Next
+        If tries > 1 Then Throw New Exception("no window " & name)
+        Return Nothing
     End Function
 
     Public Sub Hover(name As String, Optional x As Integer = 5, Optional y As Integer = 5)
-        Xdotool("mousemove --window " & Window(name) & " " & x & " " & y)
+        Run("xdotool", "mousemove --window " & Window(name) & " " & x & " " & y)
         Threading.Thread.Sleep(700)
     End Sub
 
     Public Sub Click(name As String, Optional x As Integer = 5, Optional y As Integer = 5)
         Hover(name, x, y)
-        Xdotool("click 1")
+        Run("xdotool", "click 1")
         Threading.Thread.Sleep(700)
     End Sub
 
     Public Sub Keys(keys As String)
-        Xdotool("key --delay 500 " & keys)
+        Run("xdotool", "key --delay 500 " & keys)
         Threading.Thread.Sleep(700)
     End Sub
 
@@ -75,6 +84,7 @@ Public Class Launcher
     ''' <summary>Counts the pixels of a window, as the screen shows them, that match a test.</summary>
     Public Function Pixels(name As String, test As Func(Of Color, Boolean)) As Integer
         Dim area = Geometry(Window(name))
+        Threading.Thread.Sleep(500) ' for the window to be painted
         Using shot As New Bitmap(area.Width, area.Height), g = Graphics.FromImage(shot)
             g.CopyFromScreen(area.Location, Point.Empty, area.Size)
             Pixels = 0
@@ -86,23 +96,30 @@ Public Class Launcher
         End Using
     End Function
 
-    Public Shared Function Dark(c As Color) As Boolean
-        Return c.R < 80 AndAlso c.G < 80 AndAlso c.B < 80
-    End Function
-
     ''' <summary>Run shows black text when enabled and grey text when disabled.</summary>
     Public Function RunEnabled() As Boolean
-        Return Pixels("Run game", AddressOf Dark) > 0
+        Return Pixels("Run game", Function(c) c.R < 80 AndAlso c.G < 80 AndAlso c.B < 80) > 0
     End Function
 
-    ''' <summary>The saved user.config, or "" while nothing has been saved.</summary>
-    Public Function Settings() As String
-        Dim files = Directory.GetFiles(Root & "/home", "user.config", SearchOption.AllDirectories)
-        Return If(files.Length = 0, "", File.ReadAllText(files(0)))
-    End Function
-
+    ''' <summary>A setting in the saved user.config, or "" while none is saved.</summary>
     Public Function Saved(name As String) As String
-        Return Regex.Match(Settings(), "name=""" & name & """[^>]*>\s*<value>([^<]*)<").Groups(1).Value
+        Dim settings = String.Concat(Directory.GetFiles(Root & "/home", "user.config", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
+        Return Regex.Match(settings, "name=""" & name & """[^>]*>\s*<value>([^<]*)<").Groups(1).Value.Trim()
+    End Function
+
+    ''' <summary>The processes of the stand-in game in this launcher's game folder.</summary>
+    Public Function Games() As List(Of Integer)
+        Games = New List(Of Integer)
+        For Each entry In Directory.GetDirectories("/proc")
+            Try
+                If File.ReadAllText(entry & "/cmdline").Contains(Game) Then Games.Add(CInt(Path.GetFileName(entry)))
+            Catch ex As IOException
+            End Try
+        Next
+    End Function
+
+    Public Shared Function Affinity(pid As Integer) As String
+        Return Regex.Match(File.ReadAllText("/proc/" & pid & "/status"), "Cpus_allowed:\s*(\S+)").Groups(1).Value
     End Function
 
     Private Shared Function Geometry(id As String) As Rectangle
@@ -111,23 +128,21 @@ Public Class Launcher
         Return New Rectangle(read("Absolute upper-left X"), read("Absolute upper-left Y"), read("Width"), read("Height"))
     End Function
 
-    Private Shared Function Xdotool(arguments As String) As String
-        Return Run("xdotool", arguments)
-    End Function
-
     Private Shared Function Run(command As String, arguments As String) As String
         Dim info As New ProcessStartInfo(command, arguments)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         Using p = Process.Start(info)
-            Dim text = p.StandardOutput.ReadToEnd()
+            Run = p.StandardOutput.ReadToEnd().Trim()
             p.WaitForExit()
-            Return text.Trim()
         End Using
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Program IsNot Nothing AndAlso Not Program.HasExited Then Program.Kill()
+        For Each pid In Games()
+            Process.GetProcessById(pid).Kill()
+        Next
         Directory.Delete(Root, True)
     End Sub
 End Class

@@ -90,7 +90,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub WebsiteLineTurnsBlueUnderTheMouse()
+    Public Sub WebsiteLineTurnsBlueUnderTheMouseAndOpensInExplorer()
         Using launcher As New Launcher
             launcher.Start()
             ' Under Mono the window cuts the website line short: only its top shows.
@@ -100,6 +100,8 @@ Public Class WindowTests
             Assert.True(blue() > 0)
             launcher.Hover("Help")
             Assert.Equal(0, blue())
+            launcher.Click("www.gamer-tools.example", 20, 4)
+            Assert.Contains("explorer: http://www.gamer-tools.example", launcher.Output.ToString())
         End Using
     End Sub
 End Class
