@@ -78,7 +78,7 @@ Public Class GameTests
     End Sub
 
     <Fact>
-    Public Sub FirstRunTakesThePathFromTheRegistryWhenItHoldsOne()
+    Public Sub FirstRunTakesThePathFromTheRegistry()
         Using launcher As New Launcher
             launcher.SetRegistryPath(launcher.Game)
             launcher.Start()
@@ -88,13 +88,6 @@ Public Class GameTests
             Assert.True(launcher.Program.WaitForExit(10000))
             Assert.Equal(launcher.Game, launcher.Saved("ME2Path"))
             Assert.Equal("MassEffect2.exe", launcher.Saved("ME2Exe"))
-        End Using
-
-        Using launcher As New Launcher
-            launcher.Start()
-            launcher.Window(Launcher.Title)
-            Assert.False(launcher.HasWindow("MassAffinity"))
-            Assert.False(launcher.RunEnabled())
         End Using
     End Sub
 End Class

@@ -1,12 +1,14 @@
 ''' <summary>The launcher's window, started with nothing saved.</summary>
 Public Class WindowTests
     <Fact>
-    Public Sub WindowOpensWithItsControls()
+    Public Sub WindowOpensWithItsControlsAndNoPath()
         Using launcher As New Launcher
             launcher.Start()
             For Each name In {Launcher.Title, "Path to Mass Effect 2:", "Use different executable name:", "Use default EXE name", "Run game", "Help", "Exit", "www.gamer-tools.example"}
                 launcher.Window(name)
             Next
+            ' Nothing saved and no registry value: no notice, and Run disabled.
+            Assert.False(launcher.HasWindow("MassAffinity"))
             Assert.False(launcher.RunEnabled())
         End Using
     End Sub
