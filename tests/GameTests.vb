@@ -5,8 +5,7 @@ Public Class GameTests
         launcher.SetRegistryPath(launcher.Game)
         launcher.Start()
         launcher.Message()
-        launcher.Click("Exit")
-        Assert.True(launcher.Program.WaitForExit(10000))
+        launcher.ExitSaving("MassEffect2.exe")
     End Sub
 
     ''' <summary>Waits for the game that the launcher has started, and for the launcher to close after its two ticks.</summary>
@@ -66,8 +65,7 @@ Public Class GameTests
                 launcher.Window(Launcher.Title)
                 Assert.True(launcher.RunEnabled())
                 Assert.Empty(launcher.Games())
-                launcher.Click("Exit")
-                Assert.True(launcher.Program.WaitForExit(10000))
+                launcher.ExitSaving("MassEffect2.exe")
             Next
 
             File.Delete(launcher.Game & "/Binaries/MassEffect2.exe")
@@ -84,10 +82,7 @@ Public Class GameTests
             launcher.Start()
             Assert.True(launcher.Message() < 150, "the notice")
             Assert.True(launcher.RunEnabled())
-            launcher.Click("Exit")
-            Assert.True(launcher.Program.WaitForExit(10000))
-            Assert.Equal(launcher.Game, launcher.Saved("ME2Path"))
-            Assert.Equal("MassEffect2.exe", launcher.Saved("ME2Exe"))
+            launcher.ExitSaving("MassEffect2.exe")
         End Using
     End Sub
 End Class

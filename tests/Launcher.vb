@@ -107,6 +107,14 @@ Public Class Launcher
         Return Regex.Match(settings, "name=""" & name & """[^>]*>\s*<value>([^<]*)<").Groups(1).Value.Trim()
     End Function
 
+    ''' <summary>Clicks Exit, and checks that the launcher closed having saved the game folder and this exe name.</summary>
+    Public Sub ExitSaving(exeName As String)
+        Click("Exit")
+        Assert.True(Program.WaitForExit(10000))
+        Assert.Equal(Game, Saved("ME2Path"))
+        Assert.Equal(exeName, Saved("ME2Exe"))
+    End Sub
+
     ''' <summary>The processes of the stand-in game in this launcher's game folder.</summary>
     Public Function Games() As List(Of Integer)
         Games = New List(Of Integer)

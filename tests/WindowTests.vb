@@ -31,9 +31,7 @@ Public Class WindowTests
             launcher.Click("Use default EXE name", 30, -25)
             launcher.Keys("Down Right Down Right Down Return")
             Assert.True(launcher.RunEnabled())
-            launcher.Click("Exit")
-            Assert.True(launcher.Program.WaitForExit(10000))
-            Assert.Equal(launcher.Game, launcher.Saved("ME2Path"))
+            launcher.ExitSaving("MassEffect2.exe")
         End Using
     End Sub
 
@@ -67,17 +65,11 @@ Public Class WindowTests
             launcher.Message()
             launcher.Click("Use different executable name:", 100, 25)
             launcher.Keys("End x")
-            launcher.Click("Exit")
-            Assert.True(launcher.Program.WaitForExit(10000))
-            Assert.Equal(launcher.Game, launcher.Saved("ME2Path"))
-            Assert.Equal("MassEffect2.exex", launcher.Saved("ME2Exe"))
+            launcher.ExitSaving("MassEffect2.exex")
 
             ' With the exe missing the next start shows its window; Exit saves what the boxes hold.
             launcher.Start()
-            launcher.Click("Exit")
-            Assert.True(launcher.Program.WaitForExit(10000))
-            Assert.Equal(launcher.Game, launcher.Saved("ME2Path"))
-            Assert.Equal("MassEffect2.exex", launcher.Saved("ME2Exe"))
+            launcher.ExitSaving("MassEffect2.exex")
         End Using
     End Sub
 
