@@ -1,10 +1,11 @@
 ''' <summary>Starting the stand-in game, and what decides whether the launcher starts it or shows its window.</summary>
 Public Class GameTests
-    ''' <summary>A first run from the registry, left with Exit, so that path and exe name are saved.</summary>
+    ''' <summary>A first run from the registry: the notice, then Run enabled; Exit saves path and exe name.</summary>
     Private Shared Sub Configure(launcher As Launcher)
         launcher.SetRegistryPath(launcher.Game)
         launcher.Start()
-        launcher.Message()
+        Assert.True(launcher.Message() < 150, "the notice")
+        Assert.True(launcher.RunEnabled())
         launcher.ExitSaving("MassEffect2.exe")
     End Sub
 
@@ -78,11 +79,7 @@ Public Class GameTests
     <Fact>
     Public Sub FirstRunTakesThePathFromTheRegistry()
         Using launcher As New Launcher
-            launcher.SetRegistryPath(launcher.Game)
-            launcher.Start()
-            Assert.True(launcher.Message() < 150, "the notice")
-            Assert.True(launcher.RunEnabled())
-            launcher.ExitSaving("MassEffect2.exe")
+            Configure(launcher)
         End Using
     End Sub
 End Class
