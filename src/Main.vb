@@ -36,7 +36,7 @@ Public Class Main
     End Sub
 
     Private Sub Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim lastsubkey As String = GetPathFromRegistry()
+        Dim RegistryME2Path As String = GetPathFromRegistry()
         Dim CurrentME2Path As String = My.Settings.ME2Path
         Dim CurrentME2EXEName As String = My.Settings.ME2Exe
         Dim config_needed As Boolean = False
@@ -44,9 +44,9 @@ Public Class Main
         If CurrentME2Path.Length = 0 Then
             ' GetValue returns Nothing when the key or value is absent. The box then stays empty
             ' and Run stays disabled.
-            If lastsubkey Is Nothing = False Then
-                tb_ME2Path.Text = lastsubkey
-                MsgBox("Your Mass Effect 2 path (" & lastsubkey & ") has been automatically detected via the system registry. You will now be given the opportunity to change it, if it is incorrect.", MsgBoxStyle.Information)
+            If RegistryME2Path IsNot Nothing Then
+                tb_ME2Path.Text = RegistryME2Path
+                MsgBox("Your Mass Effect 2 path (" & RegistryME2Path & ") has been automatically detected via the system registry. You will now be given the opportunity to change it, if it is incorrect.", MsgBoxStyle.Information)
                 config_needed = True
             End If
         Else
