@@ -151,9 +151,7 @@ Public Class Main
     End Sub
 
     Private Function GetPathFromRegistry() As String
-        Dim Path As String = ""
-        Path = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\BioWare\Mass Effect 2", "Path", Nothing)
-        Return Path
+        Return My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\BioWare\Mass Effect 2", "Path", Nothing)
     End Function
 
 
